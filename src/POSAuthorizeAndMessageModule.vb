@@ -83,12 +83,14 @@ Public Class POSFrontAuthorizeAndMessage
             dialogResult = frmKeyCard.ShowDialog
 
             If dialogResult = DialogResult.Cancel Then
+                frmKeyCard.Dispose()
                 staff.AuthorizeStaffID = -1
                 Return staff
             Else
                 ' The staff who logged in through the form is checked against the current shop
                 ' access level. A refusal shows a warning and returns -1.
                 If CheckIsStaffCanAccessCurrentShop(dbUtil, conn, frmKeyCard.xOutStaffInfo.iStaffID) = False Then
+                    frmKeyCard.Dispose()
                     MessageDialog(FrontUtil.POSLanguageFunction.GetLanguageText(55, 1, "ท่านไม่สามารถเข้าใช้งานร้านนี้ได้"), FrontUtil.POSLanguageFunction.GetLanguageText(55, 2, "ไม่มีสิทธิ์ใช้งานร้านนี้"), MessageBoxIcon.Warning)
                     staff.AuthorizeStaffID = -1
                     Return staff
@@ -98,6 +100,7 @@ Public Class POSFrontAuthorizeAndMessage
                 staff.AuthorizeStaffCode = frmKeyCard.xOutStaffInfo.szStaffCode
                 staff.AuthorizeStaffFirstName = frmKeyCard.xOutStaffInfo.szStaffFirstName
                 staff.AuthorizeStaffLastName = frmKeyCard.xOutStaffInfo.szStaffLastName
+                frmKeyCard.Dispose()
 
                 ' fill reason data
                 If authorizeDisplayReason = True Then
@@ -224,12 +227,14 @@ Public Class POSFrontAuthorizeAndMessage
         dialogResult = frmKeyCard.ShowDialog
 
         If dialogResult = DialogResult.Cancel Then
+            frmKeyCard.Dispose()
             staff.AuthorizeStaffID = -1
             Return staff
         Else
             ' The staff who logged in through the form is checked against the current shop access
             ' level. A refusal shows a warning and returns -1.
             If CheckIsStaffCanAccessCurrentShop(dbUtil, conn, frmKeyCard.xOutStaffInfo.iStaffID) = False Then
+                frmKeyCard.Dispose()
                 MessageDialog(FrontUtil.POSLanguageFunction.GetLanguageText(55, 1, "ท่านไม่สามารถเข้าใช้งานร้านนี้ได้"), FrontUtil.POSLanguageFunction.GetLanguageText(55, 2, "ไม่มีสิทธิ์ใช้งานร้านนี้"), MessageBoxIcon.Warning)
                 staff.AuthorizeStaffID = -1
                 Return staff
@@ -239,6 +244,7 @@ Public Class POSFrontAuthorizeAndMessage
             staff.AuthorizeStaffCode = frmKeyCard.xOutStaffInfo.szStaffCode
             staff.AuthorizeStaffFirstName = frmKeyCard.xOutStaffInfo.szStaffFirstName
             staff.AuthorizeStaffLastName = frmKeyCard.xOutStaffInfo.szStaffLastName
+            frmKeyCard.Dispose()
 
             ' fill reason data
             If showReasonTextbox = True Then
@@ -299,6 +305,7 @@ Public Class POSFrontAuthorizeAndMessage
             Dim dlgResult As DialogResult
             dlgResult = frmReason.ShowDialog
             If dlgResult = DialogResult.Cancel Then
+                frmReason.Dispose()
                 If authorizeRequireReason = True Then
                     Return False
                 Else
@@ -307,6 +314,7 @@ Public Class POSFrontAuthorizeAndMessage
             Else
                 selectReasonText = frmReason.szOutTextReason
                 selectReasonID = frmReason.iOutAryReasonID
+                frmReason.Dispose()
 
                 If authorizeRequireReason = False Then
                     Return True
@@ -335,6 +343,7 @@ Public Class POSFrontAuthorizeAndMessage
         ' Cancel returns a new object with no reason set, so a caller cannot tell it from an empty
         ' reason.
         If dlgResult = DialogResult.Cancel Then
+            frmReason.Dispose()
             Return New Data_POSAuthorize
         Else
             Dim returnReason As Data_POSAuthorize
@@ -342,6 +351,7 @@ Public Class POSFrontAuthorizeAndMessage
 
             returnReason.ReasonText = frmReason.szOutTextReason
             returnReason.ReasonID = frmReason.iOutAryReasonID
+            frmReason.Dispose()
             returnReason.AllReasonText = GetAllReasonText(dbUtil, conn, returnReason.ReasonText, returnReason.ReasonID)
 
             Return returnReason
@@ -352,7 +362,10 @@ Public Class POSFrontAuthorizeAndMessage
     Public Shared Function ConfirmDialog(ByVal message As String, ByVal title As String) As DialogResult
         Dim frmConfirmDlg As FrontCenterObjectLib.FormConfirmMsgDlg
         frmConfirmDlg = New FrontCenterObjectLib.FormConfirmMsgDlg(title, message)
-        Return frmConfirmDlg.ShowDialog
+        Dim dlgResult As DialogResult
+        dlgResult = frmConfirmDlg.ShowDialog
+        frmConfirmDlg.Dispose()
+        Return dlgResult
     End Function
 
     Public Shared Function MessageDialog(ByVal message As String, ByVal title As String, ByVal icon As MessageBoxIcon) As Integer
@@ -376,6 +389,7 @@ Public Class POSFrontAuthorizeAndMessage
 
         frmMsgDlg = New FrontCenterObjectLib.FormFrontMsgDlg(title, message, xIcon)
         frmMsgDlg.ShowDialog()
+        frmMsgDlg.Dispose()
 
         Return btnPressed
     End Function

@@ -65,9 +65,12 @@ End Class
 
 ' Answers each dialog that opens in turn as a user would, with one step each: "box=text" fills a
 ' box (a CheckedListBox ticks that index), a name alone presses that button. A dialog with no step
-' left is closed. Seen gives each dialog's type and the message it showed.
+' left is closed. The module disposes its dialogs, so what they show is taken when they first open:
+' Seen gives each dialog's type and message, Icons its picIcon image.
 Public Class Dialogs
     Public ReadOnly Forms As New List(Of Form)
+    Public ReadOnly Icons As New List(Of Drawing.Image)
+    Private ReadOnly shown As New List(Of String)
     Private ReadOnly steps As Queue(Of String())
     Private WithEvents ticker As New Timer With {.Interval = 100}
 
@@ -79,7 +82,11 @@ Public Class Dialogs
     Private Sub AnswerDialog(ByVal sender As Object, ByVal e As EventArgs) Handles ticker.Tick
         Dim form As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)
         If form Is Nothing Then Return
-        If Not Forms.Contains(form) Then Forms.Add(form)
+        If Not Forms.Contains(form) Then
+            Forms.Add(form)
+            shown.Add(form.GetType().Name & String.Concat(form.Controls.Find("lblMessage", True).Select(Function(l) If(l.Text = "", "", ": " & l.Text))))
+            Icons.Add(form.Controls.OfType(Of PictureBox)().Select(Function(p) p.Image).FirstOrDefault())
+        End If
         If steps.Count = 0 Then
             form.Close()
             Return
@@ -98,7 +105,7 @@ Public Class Dialogs
     End Sub
 
     Public Function Seen() As String()
-        Return Forms.Select(Function(f) f.GetType().Name & String.Concat(f.Controls.Find("lblMessage", True).Select(Function(l) If(l.Text = "", "", ": " & l.Text)))).ToArray()
+        Return shown.ToArray()
     End Function
 
     Public Sub [Stop]()

@@ -61,8 +61,8 @@ Public Class JobTests
         POSFrontAuthorizeAndMessage.MessageDialog("Plain", "Done", MessageBoxIcon.None)
         Assert.Equal({"FormFrontMsgDlg: Saved", "FormFrontMsgDlg: Plain"}, dialogs.Seen())
         Assert.Equal("Done", dialogs.Forms(0).Text)
-        Assert.NotNull(CType(dialogs.Forms(0).Controls("picIcon"), PictureBox).Image)
-        Assert.Null(CType(dialogs.Forms(1).Controls("picIcon"), PictureBox).Image)
+        Assert.NotNull(dialogs.Icons(0))
+        Assert.Null(dialogs.Icons(1))
     End Sub
 
     <Fact>
