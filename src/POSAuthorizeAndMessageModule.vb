@@ -63,16 +63,16 @@ Public Class POSFrontAuthorizeAndMessage
 
             Dim frmKeyCard As FrontCenterObjectLib.FormUserPwd
             Dim showDisplayMode As Integer
-            ' Program property 55 selects the last two form flags. Values 0 to 2 follow the
-            ' numbering of DisplayInputFormType, and any other value behaves like 0.
+            ' Program property 55 selects the last two form flags. Any value outside
+            ' DisplayInputFormType behaves like StaffCodeAndPassword.
             showDisplayMode = pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 55, 0)
             Select Case showDisplayMode
 
-                Case 0
+                Case DisplayInputFormType.StaffCodeAndPassword
                     frmKeyCard = New FrontCenterObjectLib.FormUserPwd(clsVariable.POSConn, clsVariable.POSDBUtil, FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSComputerID, True, permissionID, True, True)
-                Case 1
+                Case DisplayInputFormType.StaffCode
                     frmKeyCard = New FrontCenterObjectLib.FormUserPwd(clsVariable.POSConn, clsVariable.POSDBUtil, FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSComputerID, True, permissionID, True, False)
-                Case 2
+                Case DisplayInputFormType.Password
                     frmKeyCard = New FrontCenterObjectLib.FormUserPwd(clsVariable.POSConn, clsVariable.POSDBUtil, FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSComputerID, True, permissionID, False, True)
                 Case Else
                     frmKeyCard = New FrontCenterObjectLib.FormUserPwd(clsVariable.POSConn, clsVariable.POSDBUtil, FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSComputerID, True, permissionID, True, True)
@@ -208,16 +208,16 @@ Public Class POSFrontAuthorizeAndMessage
 
         Dim frmKeyCard As FrontCenterObjectLib.FormUserPwd
         Dim showDisplayMode As Integer
-        ' Program property 55 selects the last two form flags. Values 0 to 2 follow the numbering
-        ' of DisplayInputFormType, and any other value behaves like 0.
+        ' Program property 55 selects the last two form flags. Any value outside DisplayInputFormType
+        ' behaves like StaffCodeAndPassword.
         showDisplayMode = pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 55, 0)
         Select Case showDisplayMode
 
-            Case 0
+            Case DisplayInputFormType.StaffCodeAndPassword
                 frmKeyCard = New FrontCenterObjectLib.FormUserPwd(clsVariable.POSConn, clsVariable.POSDBUtil, FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSComputerID, True, permissionID, True, True)
-            Case 1
+            Case DisplayInputFormType.StaffCode
                 frmKeyCard = New FrontCenterObjectLib.FormUserPwd(clsVariable.POSConn, clsVariable.POSDBUtil, FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSComputerID, True, permissionID, True, False)
-            Case 2
+            Case DisplayInputFormType.Password
                 frmKeyCard = New FrontCenterObjectLib.FormUserPwd(clsVariable.POSConn, clsVariable.POSDBUtil, FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSComputerID, True, permissionID, False, True)
             Case Else
                 frmKeyCard = New FrontCenterObjectLib.FormUserPwd(clsVariable.POSConn, clsVariable.POSDBUtil, FrontUtil.clsUtilData.POSShopID, FrontUtil.clsUtilData.POSComputerID, True, permissionID, True, True)
