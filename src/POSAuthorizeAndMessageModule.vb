@@ -264,9 +264,7 @@ Public Class POSFrontAuthorizeAndMessage
 
     Public Shared Function StaffHasThisPermission(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffID As Integer, ByVal permissionName As String, ByVal errorHeader As String, ByVal errorMessage As String, ByVal displayErrorMessage As Boolean) As Boolean
         Dim clsVariable As ClassGlobalVariable
-        Dim staff As Data_POSAuthorize
 
-        staff = New Data_POSAuthorize
         clsVariable = New ClassGlobalVariable(dbUtil, conn)
 
         Dim hasPermission As Boolean
